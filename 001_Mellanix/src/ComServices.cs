@@ -9,7 +9,7 @@ namespace Mellanix
 {
     public class ComServices
     {
-        private TransactionProcessor advangeonProcessor;
+        private TransactionProcessor advangeonProcessor = new TransactionProcessor();
         private TransactionResponse pResponse;
 
         private Vehicle vehicleForApplication = new Vehicle();

@@ -77,7 +77,7 @@ Public Class EVTEZO360PaymentsIntegration
         For Each processrequest As DTO.ITransactionRequest In processrequests
             ' Only approved requests that carry a gateway transaction id can be voided. The
             ' declined request itself is left alone.
-            If processrequest.Response.ResultStatus = True And processrequest.Response.UniqueTransID <> String.Empty Then
+            If processrequest.Response IsNot Nothing AndAlso processrequest.Response.ResultStatus = True AndAlso processrequest.Response.UniqueTransID <> String.Empty Then
                 req = processrequest.ToVoidRequest()
                 [Void](req)
             End If
@@ -92,7 +92,7 @@ Public Class EVTEZO360PaymentsIntegration
     ''' </summary>
     Private Function AbortRequests(processrequests As List(Of DTO.ITransactionRequest)) As Boolean
         For Each processrequest As DTO.ITransactionRequest In processrequests
-            If processrequest.Response.ResultStatus = True Then
+            If processrequest.Response IsNot Nothing AndAlso processrequest.Response.ResultStatus = True Then
                 If MsgBox("Would you like to abort payment processing and void previous transactions?", vbCritical + vbYesNo + vbQuestion, "Abort Payment Processing") = vbYes Then
                     Return True
                 End If

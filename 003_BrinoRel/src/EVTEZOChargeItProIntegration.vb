@@ -71,7 +71,7 @@ Public Class EVTEZOChargeItProIntegration
     Private Sub VoidTransactions(processrequests As List(Of ITransactionRequest))
         Dim r As VoidRequest = Nothing
         For Each t As ITransactionRequest In processrequests
-            If t.Response.ResultStatus And Not t.Response.UniqueTransID = String.Empty Then
+            If t.Response IsNot Nothing AndAlso t.Response.ResultStatus AndAlso Not t.Response.UniqueTransID = String.Empty Then
                 r = t.ToVoidRequest
                 Void(r)
             End If
@@ -85,7 +85,7 @@ Public Class EVTEZOChargeItProIntegration
     ''' </summary>
     Private Function AbortRequests(processrequests As List(Of ITransactionRequest)) As Boolean
         For Each t As ITransactionRequest In processrequests
-            If t.Response.ResultStatus Then
+            If t.Response IsNot Nothing AndAlso t.Response.ResultStatus Then
                 If MsgBox("Would you like to abort payment processing and void previous transactions?", MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo, "Abort Payment Processing") = MsgBoxResult.Yes Then
                     Return True
                 End If

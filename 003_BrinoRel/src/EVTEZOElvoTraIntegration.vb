@@ -82,7 +82,7 @@ Public Class EVTEZOElvoTraIntegration
         Dim vt As Messages.VoidRequest = Nothing
 
         For Each pr In processrequests
-            If pr.Response.ResultStatus And pr.Response.UniqueTransID <> String.Empty Then
+            If pr.Response IsNot Nothing AndAlso pr.Response.ResultStatus AndAlso pr.Response.UniqueTransID <> String.Empty Then
                 vt = pr.ToVoidRequest
                 [Void](vt)
             End If
@@ -99,7 +99,7 @@ Public Class EVTEZOElvoTraIntegration
     Private Function AbortRequests(ByVal processrequests As List(Of DTO.ITransactionRequest)) As Boolean
 
         For Each pr In processrequests
-            If pr.Response.ResultStatus Then
+            If pr.Response IsNot Nothing AndAlso pr.Response.ResultStatus Then
                 If MsgBox("Would you like to abort payment processing and void previous transactions?", MsgBoxStyle.YesNo + MsgBoxStyle.Critical + MsgBoxStyle.Question, "Abort Payment Processing") = vbYes Then
 
 
@@ -189,7 +189,7 @@ Public Class EVTEZOElvoTraIntegration
 
             With transactionRequest
                 .AmountInCents = request.AmountTotal * 100
-                .TransactionType = ElvoTra.DTO.RunTransaction.OperationType.SaleReturn
+                .TransactionType = ElvoTra.DTO.RunTransaction.OperationType.Refund
                 .referenceCode = request.TransactionReference
 
             End With
@@ -257,7 +257,7 @@ Public Class EVTEZOElvoTraIntegration
 
             With transactionRequest
                 .AmountInCents = request.AmountTotal * 100
-                .TransactionType = ElvoTra.DTO.RunTransaction.OperationType.SaleReturn
+                .TransactionType = ElvoTra.DTO.RunTransaction.OperationType.Refund
                 .referenceCode = request.TransactionReference
 
             End With

@@ -86,10 +86,10 @@ Public Class TransactionRequest
     Implements BrinoRel.DTO.ITransactionRequest
 
     Public Property Misc As String
-    Public Property AmountTotal As String
-    Public Property Cashier As String
-    Public Property TransactionReference As String
-    Public Property UniqueTransReferense As String
+    Public Property AmountTotal As String Implements ITransactionRequest.AmountTotal
+    Public Property Cashier As String Implements ITransactionRequest.Cashier
+    Public Property TransactionReference As String Implements ITransactionRequest.TransactionReference
+    Public Property UniqueTransReferense As String Implements ITransactionRequest.UniqueTransReferense
     ''' <summary>
     ''' This holds exactly what was assigned through ITransactionRequest.Response, including
     ''' ITransaction types other than TransactionResponse.
@@ -122,7 +122,7 @@ Public Class TransactionRequest
     End Property
 
     Private _Response As LorbeVik.TransactionResponse
-    Public Property Source As String
+    Public Property Source As String Implements ITransactionRequest.Source
 
 End Class
 

@@ -12,6 +12,10 @@ Public Class Settings
     Public Property ProviderDescription As String Implements ISettings.ProviderDescription
     Public Property Setupparams As String Implements ISettings.Setupparams
 
+    Public Function GetSettingsValue() As String
+        Return Setupparams
+    End Function
+
 End Class
 
 

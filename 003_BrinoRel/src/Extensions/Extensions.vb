@@ -47,6 +47,23 @@ Friend Module Extensions
         Return t
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
+    Function ToTransactionResponse(Response As ElvoTra.Messages.TransactionResponse) As TransactionResponse
+        Dim t As New TransactionResponse
+        With Response
+            t.UniqueTransID = .transactionId
+            t.AccountCardType = Convert360CardTypeToEVTEZO(.cardType)
+            t.ApprovalNumberResult = .approvalCode
+            t.BillingName = .cardHolder
+            t.MaskedAccount = StrDup(12, "*") & .lastFourDigits
+            t.TransactionType = Convert360TransactionTypeToEVTEZO(.operationType)
+            t.ResultStatus = .status = "APPROVED"
+            t.Receipt = .receipt
+            t.ApprovedAmount = (.amountInCents / 100).ToString("0.00")
+        End With
+        Return t
+    End Function
+
     Private Function CreateReceipt(ResultsFields As _360Payments.Messages.TransactionResponse) As String
         ' A chip transaction is recognised only by a non-empty EMV AID; otherwise the swiped
         ' layout is used.

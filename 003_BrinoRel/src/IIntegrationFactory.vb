@@ -1,0 +1,3 @@
+Public Interface IIntegrationFactory
+    Function CreateIntegration(Settings As Messages.Settings) As Integration
+End Interface
