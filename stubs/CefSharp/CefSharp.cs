@@ -4,6 +4,7 @@
 // browser raises when a page has loaded or failed to load.
 using System;
 using System.Collections.Generic;
+using System.IO;
 using System.Net;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
@@ -112,7 +113,9 @@ namespace CefSharp.WinForms
             {
                 try
                 {
-                    Uri uri = new Uri(new Uri(AppDomain.CurrentDomain.BaseDirectory), address);
+                    Uri uri;
+                    if (!Uri.TryCreate(address, UriKind.Absolute, out uri))
+                        uri = new Uri(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, address));
                     using (WebClient client = new WebClient())
                         html = client.DownloadString(uri);
                 }
