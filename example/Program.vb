@@ -66,8 +66,9 @@ Module Program
             Case "batch"
                 Dim voidDeclined As Boolean = args.Length > 4 AndAlso args(4) = "voiddeclined"
                 Dim batch As New LorbeVik.ProcessRequests
-                For Each amount In args.Skip(If(voidDeclined, 5, 4))
-                    batch.Add(New LorbeVik.SaleRequest With {.AmountTotal = amount, .UniqueTransReferense = Guid.NewGuid().ToString("N")})
+                Dim amounts = args.Skip(If(voidDeclined, 5, 4)).ToList()
+                For i = 1 To amounts.Count
+                    batch.Add(New LorbeVik.SaleRequest With {.AmountTotal = amounts(i - 1), .TransactionReference = "B-" & i, .UniqueTransReferense = "B-" & i})
                 Next
                 Console.WriteLine("Result: " & Payments.ProcessPayments(batch, voidDeclined))
                 For Each request As LorbeVik.TransactionRequest In batch.Items

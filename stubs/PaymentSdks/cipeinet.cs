@@ -97,15 +97,16 @@ namespace cipeinet
         }
 
         /// <summary>
-        /// Voids the kept transaction named by UniqueTransRef, or when that is empty, the one sold
-        /// under TransactionReference.
+        /// Voids the kept transaction whose id is UniqueTransRef, or that was sold under
+        /// TransactionReference.
         /// </summary>
         public bool GenericVoid()
         {
             lock (kept)
             {
                 KeptTransaction original = kept.FirstOrDefault(t => t.TransactionType != "Void" && !t.Voided
-                    && (string.IsNullOrEmpty(transFields.UniqueTransRef) ? t.TransactionReference == transFields.TransactionReference : t.UniqueTransID == transFields.UniqueTransRef));
+                    && (t.UniqueTransID == transFields.UniqueTransRef
+                        || (!string.IsNullOrEmpty(transFields.TransactionReference) && t.TransactionReference == transFields.TransactionReference)));
                 if (original != null)
                     original.Voided = true;
                 return Answer("Void", original != null);
