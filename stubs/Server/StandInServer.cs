@@ -136,7 +136,7 @@ namespace StandIn
             {
                 return new MailAddress(email).Address == email;
             }
-            catch (FormatException)
+            catch (Exception ex) when (ex is FormatException || ex is ArgumentException)
             {
                 return false;
             }

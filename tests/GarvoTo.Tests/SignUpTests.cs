@@ -50,10 +50,10 @@ namespace GarvoTo.Tests
         [Fact]
         public void SignupWithNoEmailAddressAnswersAnAccountError()
         {
-            SignupResponse response = Client().Signup("not-an-address", "2HGCM82633A004352");
+            SignupResponse response = Client().Signup("", "2HGCM82633A004352");
 
             Assert.False(response.accountCreated);
-            Assert.NotNull(response.accountError);
+            Assert.Equal("Not an email address: ", response.accountError);
             Assert.True(response.vehicleCreated);
         }
 
