@@ -161,6 +161,24 @@ Public Class IntegrationTests
     End Sub
 
     <Fact>
+    Public Sub WithVoidDeclinedRequestsNotYetSentAreLeftOut()
+        ' A decline before any approval asks nothing, and the batch goes on.
+        For Each name In {"360Payments", "ChargeItPro"}
+            Dim requests = Batch("600.00", "10.00")
+            Assert.True(ProcessAnswering(DialogResult.Yes, Create(name), requests))
+            Assert.True(requests(1).Response.ResultStatus)
+        Next
+        Dim elvoTra = Batch("10.00", "600.00", "20.00")
+        elvoTra(0).TransactionReference = "B-1"
+
+        Assert.False(ProcessAnswering(DialogResult.Yes, Create("ElvoTra", "{""MerchantId"":""M1"",""RegisterId"":""R1""}"), elvoTra))
+
+        Assert.Equal("B-1", approved.OfType(Of VoidRequest)().Single().TransactionReference)
+        Assert.Null(elvoTra(2).Response)
+        Assert.Same(elvoTra, failed)
+    End Sub
+
+    <Fact>
     Public Sub AnAmountOrAReferenceThatIsMissingIsRefused()
         Dim integration = Create("360Payments")
 
