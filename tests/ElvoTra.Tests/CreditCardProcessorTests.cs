@@ -1,3 +1,4 @@
+using System;
 using ElvoTra.DTO;
 using ElvoTra.Messages;
 using Xunit;
@@ -37,6 +38,19 @@ namespace ElvoTra.Tests
 
             Assert.Equal("DECLINED", refund.status);
             Assert.Equal("REFUND", refund.operationType);
+        }
+
+        [Fact]
+        public void AnAnswerThatIsNoResponseStillEndsTheTransaction()
+        {
+            Type type = typeof(CreditCardProcessor).Assembly.GetType("ElvoTra.Messages.PaymentControl");
+            object paymentControl = Activator.CreateInstance(type);
+            type.GetField("transactionRequested").SetValue(paymentControl, true);
+
+            type.GetMethod("webView_Result").Invoke(paymentControl, new object[] { "Card reader not found" });
+
+            Assert.False((bool)type.GetField("transactionRequested").GetValue(paymentControl));
+            Assert.Null(type.GetProperty("ApiTransactionResponse").GetValue(paymentControl));
         }
 
         [Fact]

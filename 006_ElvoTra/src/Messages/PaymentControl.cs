@@ -88,7 +88,8 @@ namespace ElvoTra.Messages
 
         /// <summary>
         /// Called from page script with the JSON result text. Parses it into
-        /// ApiTransactionResponse, then stops the browser.
+        /// ApiTransactionResponse, then stops the browser. Text that is no transaction response
+        /// leaves it null.
         /// </summary>
         public void webView_Result(Object obj)
         {
@@ -99,7 +100,7 @@ namespace ElvoTra.Messages
             }
             catch (Exception exp)
             {
-                ApiTransactionResponse = JsonConvert.DeserializeObject<TransactionResponse>((dynamic)obj);
+                ApiTransactionResponse = null;
             }
             Thread.Sleep(500);
             CloseWindow();
