@@ -55,8 +55,7 @@ Public Class DebitReturnRequest
     End Property
 
     ''' <summary>
-    ''' Setting this fills only the typed field. The ITransactionRequest.Response getter keeps
-    ''' returning whatever was last set through the interface.
+    ''' Setting this also sets ITransactionRequest.Response.
     ''' </summary>
     Public Shadows Property Response As TransactionResponse
         Get
@@ -108,8 +107,7 @@ Public Class TransactionRequest
     End Property
 
     ''' <summary>
-    ''' This writes only _Response and leaves _ResponseNet untouched. After a set here, the two
-    ''' views can differ.
+    ''' This writes both fields, so ITransactionRequest.Response reads the same response.
     ''' </summary>
     Public Property Response As TransactionResponse
 
@@ -118,6 +116,7 @@ Public Class TransactionRequest
         End Get
         Set(ByVal value As TransactionResponse)
             _Response = value
+            _ResponseNet = value
         End Set
     End Property
 
