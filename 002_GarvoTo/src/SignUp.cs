@@ -92,6 +92,8 @@ namespace GarvoTo
             // Blocks on .Result, so calling from a thread with a synchronization context can
             // deadlock.
             HttpResponseMessage response = client.PostAsJsonAsync<T>(url + method, request).Result;
+            // The body is already read into memory, so the client can go.
+            client.Dispose();
             // Any status other than 200 or 201 is read as an ErrorResponse and its error text
             // thrown.
             if (response.StatusCode == HttpStatusCode.OK || response.StatusCode == HttpStatusCode.Created)
