@@ -26,7 +26,7 @@ namespace ElvoTra.Messages
         public TransactionResponse ApiTransactionResponse { get; set; }
         private TransactionRequest CurrentTransactionRequest;
 
-        //this falg used to detect if someone use this object to initiate a new transaction just after initialization
+        //this flag used to detect if someone use this object to initiate a new transaction just after initialization
         //its very important to check that before showing form and process operation.
         public bool transactionRequested = false;
 
@@ -95,10 +95,9 @@ namespace ElvoTra.Messages
         {
             try
             {
-                var responseDynamic = JsonConvert.DeserializeObject((dynamic)obj);
-                ApiTransactionResponse = JsonConvert.DeserializeObject<TransactionResponse>((dynamic)obj);
+                ApiTransactionResponse = JsonConvert.DeserializeObject<TransactionResponse>((string)obj);
             }
-            catch (Exception exp)
+            catch (Exception)
             {
                 ApiTransactionResponse = null;
             }
