@@ -40,7 +40,7 @@ Friend Module Extensions
             t.TransactionType = Convert360TransactionTypeToEVTEZO(.TransType)
             ' Approval needs an exact, case-sensitive match on "Approved"; any other result code
             ' counts as a decline.
-            t.ResultStatus = IIf(.ResultCode = "Approved", True, False)
+            t.ResultStatus = .ResultCode = "Approved"
             t.Receipt = CreateReceipt(ResultsFields)
             t.ApprovedAmount = .AmountString
         End With
@@ -121,16 +121,16 @@ Friend Module Extensions
     Private Function CreateSwipedReceipt(ResultsFields As _360Payments.Messages.TransactionResponse)
         Dim s As String = ""
         With ResultsFields
-            s += "Transaction:" & StrDup(1, Convert.ToChar(32)) & .RefID & vbCrLf
-            s += "Date:" & StrDup(8, Convert.ToChar(32)) & .TransactionDate & vbCrLf
-            s += "Type:" & StrDup(8, Convert.ToChar(32)) & .TransType & vbCrLf & vbCrLf
+            s += "Transaction:" & StrDup(1, " "c) & .RefID & vbCrLf
+            s += "Date:" & StrDup(8, " "c) & .TransactionDate & vbCrLf
+            s += "Type:" & StrDup(8, " "c) & .TransType & vbCrLf & vbCrLf
             ' The total is pushed further right, to column 28, so it stands apart from the other
             ' values.
-            s += "TOTAL: " & StrDup(20, Convert.ToChar(32)) & .AmountString & vbCrLf & vbCrLf
-            s += "Card:" & StrDup(8, Convert.ToChar(32)) & .CardType & vbCrLf
-            s += "Account:" & StrDup(4, Convert.ToChar(32)) & StrDup(12, "*") & .Last4 & vbCrLf
-            s += "Entry:" & StrDup(7, Convert.ToChar(32)) & .EntryMethod & vbCrLf
-            s += "Approval:" & StrDup(4, Convert.ToChar(32)) & .AuthCode & vbCrLf
+            s += "TOTAL: " & StrDup(20, " "c) & .AmountString & vbCrLf & vbCrLf
+            s += "Card:" & StrDup(8, " "c) & .CardType & vbCrLf
+            s += "Account:" & StrDup(4, " "c) & StrDup(12, "*") & .Last4 & vbCrLf
+            s += "Entry:" & StrDup(7, " "c) & .EntryMethod & vbCrLf
+            s += "Approval:" & StrDup(4, " "c) & .AuthCode & vbCrLf
             s += vbCrLf
             s += "   I AGREE TO PAY ABOVE" & vbCrLf
             s += "   TOTAL AMOUNT ACCORDING" & vbCrLf
@@ -149,33 +149,33 @@ Friend Module Extensions
     Private Function CreateEMVReceipt(ResultsFields As _360Payments.Messages.TransactionResponse)
         Dim s As String = ""
         With ResultsFields
-            s += "Transaction:" & StrDup(1, Convert.ToChar(32)) & .RefID & vbCrLf
-            s += "Date:" & StrDup(8, Convert.ToChar(32)) & .TransactionDate & vbCrLf
-            s += "Type:" & StrDup(8, Convert.ToChar(32)) & .TransType & vbCrLf & vbCrLf
-            s += "TOTAL: " & StrDup(20, Convert.ToChar(32)) & .AmountString & vbCrLf & vbCrLf
-            s += "Card:" & StrDup(8, Convert.ToChar(32)) & .CardType & vbCrLf
-            s += "Account:" & StrDup(4, Convert.ToChar(32)) & StrDup(12, "*") & .Last4 & vbCrLf
-            s += "Entry:" & StrDup(7, Convert.ToChar(32)) & .EntryMethod & vbCrLf
-            s += "Approval:" & StrDup(4, Convert.ToChar(32)) & .AuthCode & vbCrLf
+            s += "Transaction:" & StrDup(1, " "c) & .RefID & vbCrLf
+            s += "Date:" & StrDup(8, " "c) & .TransactionDate & vbCrLf
+            s += "Type:" & StrDup(8, " "c) & .TransType & vbCrLf & vbCrLf
+            s += "TOTAL: " & StrDup(20, " "c) & .AmountString & vbCrLf & vbCrLf
+            s += "Card:" & StrDup(8, " "c) & .CardType & vbCrLf
+            s += "Account:" & StrDup(4, " "c) & StrDup(12, "*") & .Last4 & vbCrLf
+            s += "Entry:" & StrDup(7, " "c) & .EntryMethod & vbCrLf
+            s += "Approval:" & StrDup(4, " "c) & .AuthCode & vbCrLf
             ' Always printed, because this receipt is only built when the AID is non-empty.
-            s += "AID:" & StrDup(9, Convert.ToChar(32)) & .EMV_AID & vbCrLf
+            s += "AID:" & StrDup(9, " "c) & .EMV_AID & vbCrLf
 
             ' The remaining tags are optional and are left out when empty, so no blank labels
             ' appear.
             If Not String.IsNullOrEmpty(ResultsFields.EMV_TVR) Then
-                s += "TVR:" & StrDup(9, Convert.ToChar(32)) & .EMV_TVR & vbCrLf
+                s += "TVR:" & StrDup(9, " "c) & .EMV_TVR & vbCrLf
             End If
 
             If Not String.IsNullOrEmpty(ResultsFields.EMV_TSI) Then
-                s += "TSI:" & StrDup(9, Convert.ToChar(32)) & .EMV_TSI & vbCrLf
+                s += "TSI:" & StrDup(9, " "c) & .EMV_TSI & vbCrLf
             End If
 
             If Not String.IsNullOrEmpty(ResultsFields.EMV_ARC) Then
-                s += "ARC:" & StrDup(9, Convert.ToChar(32)) & .EMV_ARC & vbCrLf
+                s += "ARC:" & StrDup(9, " "c) & .EMV_ARC & vbCrLf
             End If
 
             If Not String.IsNullOrEmpty(ResultsFields.EMV_ATC) Then
-                s += "ATC:" & StrDup(9, Convert.ToChar(32)) & .EMV_ATC & vbCrLf
+                s += "ATC:" & StrDup(9, " "c) & .EMV_ATC & vbCrLf
             End If
 
             s += vbCrLf
