@@ -265,7 +265,7 @@ Public Class EVTEZO360PaymentsIntegration
         If _settings Is Nothing Then Throw New ApplicationException("0001-Integration Settings Not Set")
         ' AndAlso makes Setup run only when the params are empty, so configured settings are never
         ' set up again here.
-        If _settings.Setupparams = String.Empty AndAlso Setup(CType(_settings, ISettings)) = String.Empty Then
+        If _settings.Setupparams = String.Empty AndAlso Setup(_settings) = String.Empty Then
             Throw New ApplicationException("0002-Integration Settings Not Set")
         End If
     End Sub
@@ -275,10 +275,9 @@ Public Class EVTEZO360PaymentsIntegration
     ''' loads the params string again before it runs.
     ''' </summary>
     Public Sub New(Settings As EVTEZO360PaymentsIntegrationSettings)
-        MyBase.New(CType(Settings, ISettings))
+        MyBase.New(Settings)
         _settings = Settings
-        Dim S As New _360Payments.DTO.CoreSettings
-        S = _360Integrator.JsonToObject(Of _360Payments.DTO.CoreSettings)(_settings.Setupparams)
+        Dim S As _360Payments.DTO.CoreSettings = _360Integrator.JsonToObject(Of _360Payments.DTO.CoreSettings)(_settings.Setupparams)
         _360Integrator.InitializeSettings(S)
     End Sub
 
@@ -347,8 +346,7 @@ Public Class EVTEZO360PaymentsIntegration
     ''' used in place of each other.
     ''' </summary>
     Public Overrides Function AccountCardTypes() As DTO.IAccountCardType
-        Dim accounttypes As New EVTEZO360PaymentsAccountCardTypes
-        Return accounttypes
+        Return New EVTEZO360PaymentsAccountCardTypes
     End Function
 End Class
 

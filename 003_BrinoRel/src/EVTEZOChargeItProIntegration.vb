@@ -120,8 +120,7 @@ Public Class EVTEZOChargeItProIntegration
             Throw New Exception("Invalid amount. Please enter a valid amount.")
         End If
 
-        ' The String is given the Integer 0 and holds "0" until the requested amount replaces it.
-        Dim ApprovedAmount As String = 0
+        Dim ApprovedAmount As String
 
         With easyIntegrator
             ' The saved setup is loaded again on every call, so a change from Setup applies to the
@@ -165,7 +164,7 @@ Public Class EVTEZOChargeItProIntegration
             Throw New Exception("Invalid amount. Please enter a valid amount.")
         End If
 
-        Dim ApprovedAmount As String = 0
+        Dim ApprovedAmount As String
 
         With easyIntegrator
             .LoadSetup(_settings.Setupparams)
@@ -202,7 +201,7 @@ Public Class EVTEZOChargeItProIntegration
             Throw New Exception("Invalid amount. Please enter a valid amount.")
         End If
 
-        Dim ApprovedAmount As String = 0
+        Dim ApprovedAmount As String
 
         With easyIntegrator
             .LoadSetup(_settings.Setupparams)
@@ -239,7 +238,7 @@ Public Class EVTEZOChargeItProIntegration
             Throw New Exception("0004-Invalid amount. Please enter a valid amount.")
         End If
 
-        Dim ApprovedAmount As String = 0
+        Dim ApprovedAmount As String
 
         With easyIntegrator
             .LoadSetup(_settings.Setupparams)
@@ -277,8 +276,7 @@ Public Class EVTEZOChargeItProIntegration
             Throw New Exception("0003-Missing Unique Transaction Reference.")
         End If
 
-        Dim ApprovedAmount As String = 0
-        ApprovedAmount = request.AmountTotal
+        Dim ApprovedAmount As String
         With easyIntegrator
             .LoadSetup(_settings.Setupparams)
             .Clear()

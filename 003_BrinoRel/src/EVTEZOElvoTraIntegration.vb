@@ -340,8 +340,7 @@ Public Class EVTEZOElvoTraIntegration
 
         _settings = Settings
 
-        Dim setupparams As New ElvoTra.DTO.CoreSettings
-        setupparams = EvdatiaIntegrator.JsonToObject(Of ElvoTra.DTO.CoreSettings)(_settings.Setupparams)
+        Dim setupparams As ElvoTra.DTO.CoreSettings = EvdatiaIntegrator.JsonToObject(Of ElvoTra.DTO.CoreSettings)(_settings.Setupparams)
 
         EvdatiaIntegrator.InitializeSettings(setupparams)
 
@@ -379,7 +378,6 @@ Public Class EVTEZOElvoTraIntegration
 
 
     Public Overrides Function AccountCardTypes() As DTO.IAccountCardType
-        Dim act As New EVTEZO360PaymentsAccountCardTypes
-        Return act
+        Return New EVTEZO360PaymentsAccountCardTypes
     End Function
 End Class
