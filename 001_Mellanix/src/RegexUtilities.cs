@@ -19,7 +19,7 @@ namespace Mellanix
             {
                 // Follows current-culture separators; null, empty or out-of-range text throws,
                 // giving false.
-                float result = float.Parse(numericInput);
+                float.Parse(numericInput);
                 return true;
             }
             catch (Exception)
